@@ -1,0 +1,32 @@
+''' <summary>
+''' 帳票ビューアー。RptMT2421_Out を作って流し、gintPrintType で 1 表示、2 印字
+''' （gstrPrinterNm、空白なら gstrIniプリンター、共に空白なら既定のプリンター）、3 ＰＤＦ書出し。
+''' </summary>
+Public Class mFrmRptPrint
+    Inherits Form
+
+    Private mViewer As New DataDynamics.ActiveReports.Viewer With {.Dock = DockStyle.Fill}
+    Private mrpt As RptMT2421_Out
+
+    Public Sub New()
+        Me.Text = gstrPGMID & " " & gHeaderTitle
+        Me.WindowState = FormWindowState.Maximized
+        Me.Controls.Add(mViewer)
+    End Sub
+
+    Private Sub mFrmRptPrint_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Shown
+        mrpt = New RptMT2421_Out
+        mrpt.Run()
+        Select Case gintPrintType
+            Case 1
+                mViewer.Document = mrpt.Document
+            Case 2
+                mrpt.Document.Print(If(gstrPrinterNm <> "", gstrPrinterNm, gstrIniプリンター))
+                Me.Close()
+            Case 3
+                Dim objPdf As New DataDynamics.ActiveReports.Export.Pdf.PdfExport
+                objPdf.Export(mrpt.Document, gobjCommDB.mstrCSV_Write_File_Name)
+                Me.Close()
+        End Select
+    End Sub
+End Class
