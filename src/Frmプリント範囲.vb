@@ -49,11 +49,11 @@ Public Class Frmプリント範囲
     Private mgbxBox(5) As GroupBox
 
     Public Sub New()
+        Me.FormBorderStyle = FormBorderStyle.FixedSingle
         Me.ClientSize = New Size(816, 720)
         Me.KeyPreview = True
         Me.ControlBox = False
         Me.StartPosition = FormStartPosition.CenterScreen
-        Me.FormBorderStyle = FormBorderStyle.FixedSingle
         CntFP.Location = New Point(0, 616)
         Me.Controls.Add(CntHP)
         Me.Controls.Add(CntFP)
@@ -164,6 +164,19 @@ Public Class Frmプリント範囲
         mlblKara(3).Visible = rbn2_6.Checked And gudt項目Data(3).mintFlag <> 0
         txt日付To.Visible = mlblKara(3).Visible
         Call fnc入力チェック()
+    End Sub
+
+    ''' <summary>
+    ''' Mono では主画面をこの画面のループの中で閉じると終了通知がこのループで消え、Application.Run が
+    ''' 戻らない。主画面の後始末が済んで画面が一つも残っていなければ、ここで終える。
+    ''' </summary>
+    Private Sub Frmプリント範囲_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles MyBase.FormClosed
+        Dim tmr As New Timer With {.Interval = 1}
+        AddHandler tmr.Tick, Sub()
+                                 tmr.Stop()
+                                 If Application.OpenForms.Count = 0 Then End
+                             End Sub
+        tmr.Start()
     End Sub
 
     Public Sub subFkey_Function()
