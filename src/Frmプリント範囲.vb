@@ -168,13 +168,13 @@ Public Class Frmプリント範囲
 
     ''' <summary>
     ''' Mono では主画面をこの画面のループの中で閉じると終了通知がこのループで消え、Application.Run が
-    ''' 戻らない。主画面の後始末が済んで画面が一つも残っていなければ、ここで終える。
+    ''' 戻らない。主画面の後始末（gFrmプリント範囲 = Nothing）が済んでいれば、ループに戻ってから終える。
     ''' </summary>
     Private Sub Frmプリント範囲_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles MyBase.FormClosed
         Dim tmr As New Timer With {.Interval = 1}
         AddHandler tmr.Tick, Sub()
                                  tmr.Stop()
-                                 If Application.OpenForms.Count = 0 Then End
+                                 If gFrmプリント範囲 Is Nothing Then End
                              End Sub
         tmr.Start()
     End Sub

@@ -2621,7 +2621,8 @@ Public Class mFrmMT2421
             .CntFP.cntsubFP_Disp(6)
 
             ' Each step runs only if the previous one returned True, so a cancel in any
-            ' aggregation dialog stops the rest and leaves gdtbMain partly filled.
+            ' aggregation dialog stops the rest, and nothing is output from the partly filled
+            ' gdtbMain.
             flg = Fnc初期在庫取得()
             If flg = True Then
                 .CntFP.mcntFPintPbar(1) = 3
@@ -2711,6 +2712,8 @@ Public Class mFrmMT2421
                 End If
 
             End If
+
+            If flg = False Then mdecRec_Cnt = 0
 
             .CntFP.mcntFPintPbar(1) = 0
             .CntFP.cntsubFP_Disp(6)

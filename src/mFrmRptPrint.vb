@@ -10,6 +10,7 @@ Public Class mFrmRptPrint
 
     Public Sub New()
         Me.Text = gstrPGMID & " " & gHeaderTitle
+        Me.Bounds = Screen.PrimaryScreen.WorkingArea
         Me.WindowState = FormWindowState.Maximized
         Me.Controls.Add(mViewer)
     End Sub

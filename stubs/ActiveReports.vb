@@ -108,24 +108,22 @@ Namespace Global.DataDynamics.ActiveReports
     Public Class Page
         Public ReadOnly Items As New List(Of PageItem)
 
-        ''' <summary>インチ単位で描く。</summary>
-        Public Sub Draw(ByVal g As Graphics, ByVal sngWidth As Single, ByVal sngHeight As Single)
-            g.FillRectangle(Brushes.White, 0, 0, sngWidth, sngHeight)
+        ''' <summary>一インチを sngScale 単位として (sngX, sngY) から描く。</summary>
+        Public Sub Draw(ByVal g As Graphics, ByVal sngScale As Single, ByVal sngX As Single, ByVal sngY As Single, ByVal sngWidth As Single, ByVal sngHeight As Single)
+            g.FillRectangle(Brushes.White, sngX, sngY, sngWidth * sngScale, sngHeight * sngScale)
             For Each udt As PageItem In Items
+                Dim rct As New RectangleF(sngX + udt.X * sngScale, sngY + udt.Y * sngScale, udt.W * sngScale, udt.H * sngScale)
                 Select Case udt.Kind
                     Case 0
-                        Using fnt As New Font(Document.FontName, udt.FontSize, If(udt.Bold, FontStyle.Bold, FontStyle.Regular), GraphicsUnit.Point)
-                            Using fmt As New StringFormat With {.Alignment = CType(udt.Align, StringAlignment), .LineAlignment = StringAlignment.Center, .FormatFlags = StringFormatFlags.NoWrap}
-                                g.DrawString(udt.Text, fnt, Brushes.Black, New RectangleF(udt.X, udt.Y, udt.W, udt.H), fmt)
-                            End Using
+                        Using fnt As New Font(Document.FontName, udt.FontSize / 72 * sngScale, If(udt.Bold, FontStyle.Bold, FontStyle.Regular), GraphicsUnit.World)
+                            Dim szf As SizeF = g.MeasureString(udt.Text, fnt)
+                            g.DrawString(udt.Text, fnt, Brushes.Black, rct.X + (rct.Width - szf.Width) * udt.Align / 2, rct.Y + (rct.Height - szf.Height) / 2)
                         End Using
                     Case 1
-                        Using pen As New Pen(Color.Black, 0.01F)
-                            g.DrawLine(pen, udt.X, udt.Y, udt.W, udt.H)
-                        End Using
+                        g.DrawLine(Pens.Black, rct.X, rct.Y, sngX + udt.W * sngScale, sngY + udt.H * sngScale)
                     Case 2
                         Using br As New SolidBrush(udt.Color)
-                            g.FillRectangle(br, udt.X, udt.Y, udt.W, udt.H)
+                            g.FillRectangle(br, rct)
                         End Using
                 End Select
             Next
@@ -146,9 +144,8 @@ Namespace Global.DataDynamics.ActiveReports
                 prn.DefaultPageSettings.Landscape = PageWidth > PageHeight
                 AddHandler prn.PrintPage,
                     Sub(sender As Object, e As Printing.PrintPageEventArgs)
-                        e.Graphics.PageUnit = GraphicsUnit.Inch
-                        e.Graphics.PageScale = 1
-                        Pages(intPage).Draw(e.Graphics, PageWidth, PageHeight)
+                        e.Graphics.PageUnit = GraphicsUnit.Point
+                        Pages(intPage).Draw(e.Graphics, 72, 0, 0, PageWidth, PageHeight)
                         intPage += 1
                         e.HasMorePages = intPage < Pages.Count
                     End Sub
@@ -308,11 +305,8 @@ Namespace Global.DataDynamics.ActiveReports
             MyBase.OnPaint(e)
             If mdoc Is Nothing Then Return
             For i As Integer = 0 To mdoc.Pages.Count - 1
-                Dim st As Drawing2D.GraphicsState = e.Graphics.Save()
-                e.Graphics.TranslateTransform(AutoScrollPosition.X + 0.2F * Zoom, AutoScrollPosition.Y + (0.1F + i * (mdoc.PageHeight + 0.2F)) * Zoom)
-                e.Graphics.ScaleTransform(Zoom, Zoom)
-                mdoc.Pages(i).Draw(e.Graphics, mdoc.PageWidth, mdoc.PageHeight)
-                e.Graphics.Restore(st)
+                mdoc.Pages(i).Draw(e.Graphics, Zoom, AutoScrollPosition.X + 0.2F * Zoom, AutoScrollPosition.Y + (0.1F + i * (mdoc.PageHeight + 0.2F)) * Zoom,
+                                   mdoc.PageWidth, mdoc.PageHeight)
             Next
         End Sub
     End Class
