@@ -92,11 +92,12 @@ Public Class Frm集計明細
 
     ''' <summary>Shown は初回しか起きないので、表示される度にループへ集計を預ける。</summary>
     Private Sub Frm集計明細_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.VisibleChanged
-        If Me.Visible Then Me.BeginInvoke(New MethodInvoker(AddressOf sub集計))
+        If Me.Visible = False Then Return
+        gblnCancel = False
+        Me.BeginInvoke(New MethodInvoker(AddressOf sub集計))
     End Sub
 
     Private Sub sub集計()
-        gblnCancel = False
         Dim lstItem As New List(Of Integer)
         For n As Integer = 1 To 40
             If gPara取得(n).blnGetFlag Then lstItem.Add(n)

@@ -31,12 +31,12 @@ Public Module TestHelper
     End Sub
 
     ''' <summary>Writes the settings file and gives the program its objects afresh, as at a start.</summary>
-    Public Sub subInit(Optional ByVal strOperator As String = "00001")
+    Public Sub subInit(Optional ByVal blnKeepDefinition As Boolean = False)
         subExec(BaseRows)
         Directory.CreateDirectory(Application.StartupPath & "/INI")
-        File.Delete(Application.StartupPath & "/INI/MT2421_店舗在庫詳細表.xml")
+        If Not blnKeepDefinition Then File.Delete(Application.StartupPath & "/INI/MT2421_店舗在庫詳細表.xml")
         gobjCommDB = New ClsCommDB With {.mstrPATH = Application.StartupPath}
-        gobjCommDB.Xml初期設定 = New ClsCommDB.XmlIniData With {.Xml会社 = "1", .Xml店舗 = "1", .Xml名称 = "本社", .Xml端末 = "1", .Xml担当者 = strOperator,
+        gobjCommDB.Xml初期設定 = New ClsCommDB.XmlIniData With {.Xml会社 = "1", .Xml店舗 = "1", .Xml名称 = "本社", .Xml端末 = "1", .Xml担当者 = "00001",
             .Xml複数起動 = "0", .Xmlオラクル = "Host=localhost;Database=mt2421_test;Username=mt2421;Password=mt2421", .XmlCSV_READ_Last = "0",
             .XmlCSV_WRITE_PATH = Path.GetTempPath, .XmlCSV_WRITE_PATHLast = Path.GetTempPath, .XmlCSV_WRITE_Last = "0", .XmlPDF_PATH = Path.GetTempPath,
             .Xml端末Level = "0", .Xml担当Level = "0", .XmlメンテMode = "0", .Xml実行チェック = "0", .XmlSuperPassWord = "0", .XmlPrintNo = "0", .Xml検索 = "0",
