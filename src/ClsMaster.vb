@@ -25,12 +25,16 @@ Public Class ClsTenpo
 
     ''' <summary>
     ''' 会社の店舗 From～To を一行ずつ（blnItem）、総計の 99999 行を（blnAll）dtb へ追加する。
+    ''' 店舗が自由選択（定義フラグ 10/11）の時は選んだ店舗だけ。
     ''' </summary>
     Public Function FncTENPO_DataTable_Get(ByVal dtb As DataTable, ByVal blnItem As Boolean, ByVal blnAll As Boolean,
                                            ByVal intFrom As Integer, ByVal intTo As Integer) As Boolean
         If blnItem Then
+            Dim blnFree As Boolean = gudt項目Data(1).mintFlag = 10 Or gudt項目Data(1).mintFlag = 11
+            Dim udtSEL() As Frm選択.選択SET = gFrmプリント範囲.gFrm店舗選択.mudtSEL
             For Each dRow As DataRow In fncSelect("SELECT TENPO, NAME FROM TENPO WHERE KAISYA = @p0 AND TENPO BETWEEN @p1 AND @p2 ORDER BY TENPO",
                                                   mintKAISYA, intFrom, intTo).Rows
+                If blnFree AndAlso Not udtSEL.Any(Function(u) u.blnSEL And u.intCd = CInt(dRow("TENPO"))) Then Continue For
                 Dim dRowAdd As DataRow = dtb.NewRow
                 dRowAdd("TENPO") = dRow("TENPO")
                 dRowAdd("NAME") = dRow("NAME")

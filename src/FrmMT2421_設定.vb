@@ -16,7 +16,7 @@ Public Class FrmMT2421_設定
     Public Sub New()
         Me.Text = gstrPGMID & " 設定"
         Me.ClientSize = New Size(372, 96)
-        Me.StartPosition = FormStartPosition.CenterParent
+        Me.StartPosition = FormStartPosition.CenterScreen
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
         Me.Controls.AddRange(New Control() {New Label With {.Text = "プリンター", .Location = New Point(12, 20), .AutoSize = True}, mcmbPrinter, btnOK, btnCancel})
         Me.AcceptButton = btnOK

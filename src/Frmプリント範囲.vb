@@ -46,6 +46,7 @@ Public Class Frmプリント範囲
         "担当者", "クラス", "委託", "レポート", "レジ", "品番", "カラー", "サイズ", "季節", "年月日", "年月日２", "年月日３", "年月日４"}
     Private mlbl項目(23), mlblKara(23) As Label
     Private mtxtFrom(23), mtxtTo(23) As NnsTextBox.NnsTextBox
+    Private mbtn選択(23) As Button
     Private mgbxBox(5) As GroupBox
 
     Public Sub New()
@@ -69,7 +70,9 @@ Public Class Frmプリント範囲
             AddHandler mtxtTo(i).Enter, AddressOf txt_Enter
             AddHandler mtxtFrom(i).TextChanged, AddressOf txt_TextChanged
             AddHandler mtxtTo(i).TextChanged, AddressOf txt_TextChanged
-            Me.Controls.AddRange(New Control() {mlbl項目(i), mtxtFrom(i), mlblKara(i), mtxtTo(i)})
+            mbtn選択(i) = New Button With {.Text = "自由選択", .Size = New Size(100, 24), .Visible = False, .Tag = i}
+            AddHandler mbtn選択(i).Click, Sub(sender As Object, e As EventArgs) fnc選択画面(CInt(CType(sender, Control).Tag)).ShowDialog(Me)
+            Me.Controls.AddRange(New Control() {mlbl項目(i), mtxtFrom(i), mlblKara(i), mtxtTo(i), mbtn選択(i)})
         Next
         lbl年月 = mlbl項目(2)
 
@@ -120,7 +123,9 @@ Public Class Frmプリント範囲
                 mlblKara(i).Location = New Point(mtxtFrom(i).Right + 4, .mintPosY + 3)
                 mtxtTo(i).Location = New Point(mtxtFrom(i).Right + 24, .mintPosY)
                 mlbl項目(i).Visible = .mintFlag <> 0
-                mtxtFrom(i).Visible = .mintFlag <> 0
+                mtxtFrom(i).Visible = .mintFlag <> 0 And fnc選択画面(i) Is Nothing
+                mbtn選択(i).Location = mtxtFrom(i).Location
+                mbtn選択(i).Visible = .mintFlag <> 0 And fnc選択画面(i) IsNot Nothing
                 mlblKara(i).Visible = .mintFlag <> 0 And .mintToTxtFlag = 1
                 mtxtTo(i).Visible = mlblKara(i).Visible
             End With
@@ -158,6 +163,19 @@ Public Class Frmプリント範囲
         Next
         RaiseEvent Frmプリント範囲_ShownGo()
     End Sub
+
+    ''' <summary>定義フラグ 10/11 の項目で入力欄の代わりに開く選択画面。それ以外は Nothing。</summary>
+    Private Function fnc選択画面(ByVal i As Integer) As Frm選択
+        If gudt項目Data(i).mintFlag <> 10 And gudt項目Data(i).mintFlag <> 11 Then Return Nothing
+        Select Case i
+            Case 1 : Return gFrm店舗選択
+            Case 6 : Return gFrm部門選択
+            Case 7 : Return gFrm仕入選択
+            Case 8 : Return gFrmメーカー選択
+            Case 19 : Return gFrm季節選択
+        End Select
+        Return Nothing
+    End Function
 
     ''' <summary>期間指定の時だけ日付の To を出す。</summary>
     Private Sub rbn2_6_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)

@@ -12,7 +12,13 @@ Public Class mFrmRptPrint
         Me.Text = gstrPGMID & " " & gHeaderTitle
         Me.Bounds = Screen.PrimaryScreen.WorkingArea
         Me.WindowState = FormWindowState.Maximized
+        Me.KeyPreview = True
         Me.Controls.Add(mViewer)
+    End Sub
+
+    ''' <summary>Esc で閉じて範囲画面へ戻る。</summary>
+    Private Sub mFrmRptPrint_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
+        If e.KeyCode = Keys.Escape Then Me.Close()
     End Sub
 
     Private Sub mFrmRptPrint_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Shown

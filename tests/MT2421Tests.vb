@@ -227,3 +227,26 @@ Public Class SettingTests
     End Sub
 
 End Class
+
+Public Class FreeSelectionTests
+
+    <Fact>
+    Public Sub TickedStores_ReachTheAggregationFilter_AndNoneTicked()
+        subRun(Sub(frm)
+                   gudt項目Data(1).mintFlag = 10
+                   gFrmプリント範囲.txt日付From.Text = "2026/12/16"
+                   With gFrmプリント範囲.gFrm店舗選択
+                       .mudtSEL = {New Frm選択.選択SET With {.intCd = 1, .blnSEL = True}, New Frm選択.選択SET With {.intCd = 2},
+                                   New Frm選択.選択SET With {.intCd = 3, .blnSEL = True}}
+                       Dim dtb As DataTable = fnc集計(frm, 3)
+                       Assert.Equal(New Integer() {1, 3, 99999}, dtb.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("TENPO"))).ToArray)
+                       Assert.Equal(105D, fncRow(dtb, 99999)("SZAI_TA_KOSU"))
+                       .mudtSEL = {New Frm選択.選択SET With {.intCd = 1}}
+                   End With
+                   fncCall(frm, "sub集計明細_共通項目作成")
+                   Assert.True(gFrm集計明細.mblnTenpoFree And gFrm集計明細.gPara基本(3).blnWhereFlag)
+                   Assert.Equal(0, gFrm集計明細.mintTENPO_Free_MAX)
+               End Sub)
+    End Sub
+
+End Class
