@@ -70,6 +70,9 @@ Public Module TestHelper
                                       exBody = ex
                                   End Try
                                   subKey(dlg, 1)
+                                  ' F1 ends the process once the dialog's loop finds no dialog left
+                                  ' (Frmプリント範囲_FormClosed): a fresh one keeps the runner alive.
+                                  gFrmプリント範囲 = New Frmプリント範囲
                               End Sub
         frm.Show()
         If exBody IsNot Nothing Then Throw New Exception("test body failed", exBody)
