@@ -108,7 +108,7 @@ Public Class ClsCommDB
         End Try
     End Sub
 
-    ''' <summary>Shift_JIS で書込む。blnAppend False は新規作成でそのまま、True は追記して改行。</summary>
+    ''' <summary>Shift_JIS で書込む。blnAppend False は新規作成でそのまま、True は追記して改行。書けない時は False。</summary>
     Public Function pfcCSV_Write_Item(ByVal strPGMID As String, ByVal blnAppend As Boolean, ByVal strText As String) As Boolean
         Try
             Using sw As New StreamWriter(mstrCSV_Write_File_Name, blnAppend, Shift_JIS)
@@ -116,7 +116,7 @@ Public Class ClsCommDB
                 If blnAppend Then sw.Write(vbCrLf)
             End Using
             Return True
-        Catch ex As IOException
+        Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
             Return False
         End Try
     End Function

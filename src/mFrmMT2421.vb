@@ -290,6 +290,8 @@ Public Class mFrmMT2421
         mstrCommand = Command()
 
         Call subXml_画面定義_Read()
+        ' Message 90 closed the form, and FormClosed has released the objects used below.
+        If gFrmプリント範囲 Is Nothing Then Exit Sub
 
         'システムマスタ情報取得
         gobjSystm.subシステム_Clear_All()
@@ -317,6 +319,8 @@ Public Class mFrmMT2421
     Private Sub FrmMT2421_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
 
         Dim i As Integer
+        ' Load closed the form (message 90): Mono still raises Shown.
+        If gFrmプリント範囲 Is Nothing Then Exit Sub
         With gFrmプリント範囲
             '開始時に処理する内容（ローカルプロシージャ）をイベントハンドラへ追加
             AddHandler .Frmプリント範囲_Out, AddressOf gFrmプリント範囲_Out

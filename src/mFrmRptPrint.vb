@@ -1,6 +1,6 @@
 ''' <summary>
 ''' 帳票ビューアー。RptMT2421_Out を作って流し、gintPrintType で 1 表示、2 印字
-''' （gstrPrinterNm、空白なら gstrIniプリンター、共に空白なら既定のプリンター）、3 ＰＤＦ書出し。
+''' （gstrPrinterNm、空白なら gstrIniプリンター、共に空白なら既定のプリンター）、3 ＰＤＦ書出し（書けない時はメッセージ 20）。
 ''' </summary>
 Public Class mFrmRptPrint
     Inherits Form
@@ -32,7 +32,12 @@ Public Class mFrmRptPrint
                 Me.Close()
             Case 3
                 Dim objPdf As New DataDynamics.ActiveReports.Export.Pdf.PdfExport
-                objPdf.Export(mrpt.Document, gobjCommDB.mstrCSV_Write_File_Name)
+                Try
+                    objPdf.Export(mrpt.Document, gobjCommDB.mstrCSV_Write_File_Name)
+                Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
+                    ' 書けないファイルは書込みエラー（ＣＳＶと同じメッセージ 20）。
+                    If gobjCommDB.FncGET_MSG(20, 20) = True Then MsgBox(gobjCommDB.mstrMsg_1)
+                End Try
                 Me.Close()
         End Select
     End Sub

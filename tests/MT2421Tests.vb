@@ -19,6 +19,15 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub UnreadableDefinition_ShowsMessage90_AndCloses()
+        subInit()
+        File.WriteAllText(Application.StartupPath & "/INI/MT2421_店舗在庫詳細表.xml", "<XmlData>", Encoding.GetEncoding("Shift_JIS"))
+        Dim frm As New mFrmMT2421
+        Assert.Equal({"画面定義ファイルを読めませんでした。"}, fncMsgBox(Sub() frm.Show()))
+        Assert.Null(gFrmプリント範囲)
+    End Sub
+
+    <Fact>
     Public Sub StartArgument_ChoosesThePeriodOption()
         subRun(Sub(frm)
                    For Each strArg As String In {"3", "5", "x"}
@@ -90,6 +99,8 @@ Public Class AggregationTests
                    Assert.StartsWith("3,郊外店,0,", strLine(4))
                    Assert.Equal(",店舗合計,155,93000,155000,60,36000,60000,9,5400,9000,-4,-2400,-4000,2,1200,2000,-1,-600,-1000,66,39600,66000,40,24000,37500," &
                                 "-2,-1200,-2000,179,107400,179000,140000,76.71,13500,36.00,", strLine(5))
+                   gobjCommDB.mstrCSV_Write_File_Name = Path.GetTempPath
+                   Assert.False(gobjCommDB.pfcCSV_Write_Item(gstrPGMID, False, "x"))
                    ' 店舗合計 off: the stores only.
                    gFrmプリント範囲.chk1_2.Checked = False
                    Assert.Equal(3, fnc集計(frm, 3).Rows.Count)
@@ -198,6 +209,9 @@ Public Class ReportTests
                    gintPrintType = 3
                    Call New mFrmRptPrint().ShowDialog()
                    Assert.Equal("%PDF", Encoding.ASCII.GetString(File.ReadAllBytes(gobjCommDB.mstrCSV_Write_File_Name), 0, 4))
+                   ' A file that can't be written: message 20, and the viewer closes.
+                   gobjCommDB.mstrCSV_Write_File_Name = Path.GetTempPath
+                   Assert.Equal({"書込み中にエラーが発生しました。"}, fncMsgBox(Sub() Call New mFrmRptPrint().ShowDialog()))
                    gstrPrinterNm = "PDF"
                    gintPrintType = 2
                    Call New mFrmRptPrint().ShowDialog()

@@ -83,6 +83,22 @@ Public Module TestHelper
         fncCall(dlg, "subKey_処理", n)
     End Sub
 
+    ''' <summary>Runs the body and answers each message box it shows with OK; returns their texts.</summary>
+    Public Function fncMsgBox(ByVal body As Action) As List(Of String)
+        Dim lst As New List(Of String)
+        Using tmr As New Timer With {.Interval = 100}
+            AddHandler tmr.Tick, Sub()
+                                     For Each frm As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm").ToList
+                                         lst.Add(CStr(fncField(frm, "msgbox_text")))
+                                         frm.Close()
+                                     Next
+                                 End Sub
+            tmr.Start()
+            body()
+        End Using
+        Return lst
+    End Function
+
     Public Function fncCall(ByVal obj As Object, ByVal strName As String, ParamArray args() As Object) As Object
         Return obj.GetType.GetMethod(strName, Flags).Invoke(obj, args)
     End Function
