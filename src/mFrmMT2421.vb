@@ -4,7 +4,7 @@ Option Explicit On
 Imports System.IO
 Imports System.Text
 Imports System.Data
-Imports ActiveReports
+Imports DataDynamics.ActiveReports
 
 Public Class mFrmMT2421
 
