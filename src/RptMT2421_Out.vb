@@ -341,7 +341,7 @@ Public Class RptMT2421_Out
         Line4 = Me.ReportFooter.Controls(16)
     End Sub
 
-    Private Sub RptMT2401_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) _
+    Private Sub RptMT2421_Out_DataInitialize(ByVal sender As Object, ByVal e As System.EventArgs) _
         Handles MyBase.DataInitialize
 
         ' When gintIniTotalPage is 1, the page number and its label are hidden and Label6 moves to
@@ -423,12 +423,8 @@ Public Class RptMT2421_Out
     End Sub
 
     'レポートの内容をもつデータをセットするには、レポートの Fetch Dataイベントを使います。
-    Private Sub RptMT2401_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) _
+    Private Sub RptMT2421_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) _
         Handles MyBase.FetchData
-
-        Dim mintKMF_COLS As Integer = gdtbMain.Columns.Count
-        ' 繰り返し用カウンタ
-        Dim intCnt As Integer = 0
 
         '値がなくなった場合は、eArgs.EOF を TRUE にセットします。
         If mintI > mintDitailMax - 1 Then
