@@ -586,39 +586,39 @@ Public Class RptMT2421_Out
         ' formatted detail band.
         i += 1
 
-        Dim URIAGE, ARARI As Decimal
+        Dim GENKA, URIAGE As Decimal
+        GENKA = 0
         URIAGE = 0
-        ARARI = 0
 
-        '売上表売上
+        '売上表原価
         If gintSORI_Type = 0 Then
-            ' URIAGE is the amount subtracted from ARARI to get the gross profit. It is parsed
+            ' GENKA is the amount subtracted from URIAGE to get the gross profit. It is parsed
             ' back from the formatted detail text, so these text boxes must hold numeric text,
             ' including on the store-total row. CDec of an empty string throws.
-            URIAGE = CDec(txtURIALL_DKEI.Text)
+            GENKA = CDec(txtURIALL_DKEI.Text)
         Else
             ' When gintSORI_Type is not 0, ROSS is taken off first. For example, 800,000 − 20,000
             ' = 780,000.
-            URIAGE = CDec(txtURIALL_DKEI.Text) - CDec(txtROSS.Text)
+            GENKA = CDec(txtURIALL_DKEI.Text) - CDec(txtROSS.Text)
         End If
 
-        '売上表値引
-        ARARI = CDec(txtURIALL_UKEI.Text)
+        '売上表売上
+        URIAGE = CDec(txtURIALL_UKEI.Text)
 
 
         '売上総利額
-        txtSORI.Text = Format(ARARI - URIAGE, "####,###,##0")
+        txtSORI.Text = Format(URIAGE - GENKA, "####,###,##0")
 
         '売上総利率（少額関係なし）
-        If ARARI - URIAGE < 1 Or ARARI < 1 Then
-            ' The rate is blank whenever the profit or ARARI is below 1. Losses, zero sales and
+        If URIAGE - GENKA < 1 Or URIAGE < 1 Then
+            ' The rate is blank whenever the profit or URIAGE is below 1. Losses, zero sales and
             ' fractional amounts therefore print no rate, and the division below never sees a zero
             ' or negative divisor.
             txtSORIRITU.Text = ""
         Else
-            ' The "%" in the format multiplies by 100. For example, ARARI 1,000,000 and URIAGE
+            ' The "%" in the format multiplies by 100. For example, URIAGE 1,000,000 and GENKA
             ' 780,000 give 220,000 / 1,000,000 = 0.22, printed as "22.00%".
-            txtSORIRITU.Text = Format((ARARI - URIAGE) / ARARI, "##0.00%")
+            txtSORIRITU.Text = Format((URIAGE - GENKA) / URIAGE, "##0.00%")
         End If
 
     End Sub
