@@ -23,7 +23,7 @@ Public Class Frm集計明細
     End Structure
 
     Public Structure Paraヒント
-        Public strHinto As String
+        Public strHint As String
     End Structure
 
     Public gPara基本(29) As Para基本
@@ -193,7 +193,7 @@ Public Class Frm集計明細
         Dim strTable As String = udt.strTable.ToLower
         Dim lstValue As New List(Of String)
         Using cmd As New Npgsql.NpgsqlCommand("", gcnnMate)
-            Dim strSQL As New System.Text.StringBuilder("SELECT " & If(gParaヒント(fncヒント番号(strTable)).strHinto, "") & " ")
+            Dim strSQL As New System.Text.StringBuilder("SELECT " & If(gParaヒント(fncヒント番号(strTable)).strHint, "") & " ")
             For Each k As Integer In lstGroup
                 strSQL.Append("T." & mstrWhereCol(k) & ", ")
             Next

@@ -102,7 +102,7 @@ Public Module ModMT2421_Main
     End Structure
 
     Public Structure CommandData
-        Public mstrConnand As String
+        Public mstrCommand As String
     End Structure
 
     Public Structure 項目Data

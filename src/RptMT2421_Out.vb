@@ -13,7 +13,7 @@ Public Class RptMT2421_Out
     Private mRow_Main As DataRow
     '明細行管理
     Private mintGyo As Integer '明細
-    Private mintDataMax, mintDitailMax As Integer '明細
+    Private mintDataMax, mintDetailMax As Integer '明細
     Private mintMaxPage, mintPage As Integer
     Private mbln1LinePrint As Boolean
 
@@ -27,7 +27,7 @@ Public Class RptMT2421_Out
         mintI = 0
         i = 1
         ' The row count is fixed at this point. Rows added to gdtbMain later are never fetched.
-        mintDitailMax = ModMT2421_Main.gdtbMain.Rows.Count
+        mintDetailMax = ModMT2421_Main.gdtbMain.Rows.Count
 
         'この呼び出しは、Visual Basic Reportデザイナで必要です。
         InitializeReport()
@@ -418,7 +418,7 @@ Public Class RptMT2421_Out
         ' The Japanese characters in the pattern are copied as literal text around the date and
         ' time parts.
         Me.Fields("DATE").Value = Format(Now, "印字日時 : yyyy年MM月dd日 HH:mm:ss")
-        gcntFP.mcntFPintPbar(0) = mintDitailMax   'プログレスバー最大
+        gcntFP.mcntFPintPbar(0) = mintDetailMax   'プログレスバー最大
 
     End Sub
 
@@ -427,7 +427,7 @@ Public Class RptMT2421_Out
         Handles MyBase.FetchData
 
         '値がなくなった場合は、eArgs.EOF を TRUE にセットします。
-        If mintI > mintDitailMax - 1 Then
+        If mintI > mintDetailMax - 1 Then
             ' With zero rows this is hit on the first call, so no detail band is printed. mintI is
             ' not advanced on this path, and later calls keep returning EOF.
             eArgs.EOF = True
@@ -632,7 +632,7 @@ Public Class RptMT2421_Out
         Dim intMax As Integer
         Dim strSort As String = " POSY "
 
-        Call subdtbTilet_New_Set(dtbTitle)
+        Call subdtbTitle_New_Set(dtbTitle)
         ' intJ starts at -1 and is raised once per added row, so it ends as the index of the last
         ' row. Sub検索条件設定 uses it as its loop limit.
         intMax = -1
@@ -763,7 +763,7 @@ Public Class RptMT2421_Out
     End Sub
 
     '検索条件テーブル作成
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
         ' The default values matter because some rows never set TO or TOFLAG, for example a
         ' single-store store row or a date row whose To box is hidden. Those rows fall back to ""
         ' and 0, which lets Sub検索条件設定 run CInt(TOFLAG) and CStr(TO) without hitting DBNull.

@@ -473,14 +473,14 @@ Public Class mFrmMT2421
             ' An empty argument equals Nothing in a VB string comparison, so no argument also
             ' gives 6.
             If .gudtラジオボックス項目Data(i).mintFlag = 1 Then
-                If gudtCommandData(1).mstrConnand = Nothing Then
+                If gudtCommandData(1).mstrCommand = Nothing Then
                     .gudtラジオボックス項目Data(i).mblnchkNm6_Chk = True
-                ElseIf IsNumeric(gudtCommandData(1).mstrConnand) = False Then
+                ElseIf IsNumeric(gudtCommandData(1).mstrCommand) = False Then
                     .gudtラジオボックス項目Data(i).mblnchkNm6_Chk = True
-                ElseIf CInt(gudtCommandData(1).mstrConnand) = 0 Then
+                ElseIf CInt(gudtCommandData(1).mstrCommand) = 0 Then
                     .gudtラジオボックス項目Data(i).mblnchkNm6_Chk = True
                 Else
-                    Select Case (CInt(gudtCommandData(1).mstrConnand))
+                    Select Case (CInt(gudtCommandData(1).mstrCommand))
                         Case 1
                             .gudtラジオボックス項目Data(i).mblnchkNm1_Chk = True
                         Case 2
@@ -731,15 +731,15 @@ Public Class mFrmMT2421
         For i = 0 To strData.GetUpperBound(0)
             Select Case i
                 Case 0
-                    gudtCommandData(1).mstrConnand = strData(0)
+                    gudtCommandData(1).mstrCommand = strData(0)
                 Case 1
-                    gudtCommandData(2).mstrConnand = strData(1)
+                    gudtCommandData(2).mstrCommand = strData(1)
                 Case 2
-                    gudtCommandData(3).mstrConnand = strData(2)
+                    gudtCommandData(3).mstrCommand = strData(2)
                 Case 3
-                    gudtCommandData(4).mstrConnand = strData(3)
+                    gudtCommandData(4).mstrCommand = strData(3)
                 Case 4
-                    gudtCommandData(5).mstrConnand = strData(4)
+                    gudtCommandData(5).mstrCommand = strData(4)
             End Select
         Next i
     End Sub
@@ -1782,9 +1782,9 @@ Public Class mFrmMT2421
 
             ' These are Oracle optimizer hints naming the index to use in the queries gFrm集計明細
             ' builds.
-            .gParaヒント(4).strHinto = " /*+ INDEX(urtzm urtzm_idx_3) */ "
-            .gParaヒント(6).strHinto = " /*+ INDEX(sitzm sitzm_idx_3) */ "
-            .gParaヒント(8).strHinto = " /*+ INDEX(idotz idotz_idx_3) */ "
+            .gParaヒント(4).strHint = " /*+ INDEX(urtzm urtzm_idx_3) */ "
+            .gParaヒント(6).strHint = " /*+ INDEX(sitzm sitzm_idx_3) */ "
+            .gParaヒント(8).strHint = " /*+ INDEX(idotz idotz_idx_3) */ "
 
             '店舗
             If gudt項目Data(1).mintFlag = 0 Then
